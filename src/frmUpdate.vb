@@ -49,6 +49,7 @@ Partial Public Class frmUpdate
     End Sub
 
     Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        realSize = Me.Size
         ResizeForm()
         If IO.File.Exists(GetCurrentDirectory() & "\EBI.ini") = False Then
             MsgBox("ini dosya bulunamadı!")
