@@ -23,7 +23,7 @@ Partial Public Class frmUpdate
     ' Update URL
     Private strWSUrl As String
     Private UpdateUrl As String
-    Private UpdateFileUrl As String
+    Private UpdateFileUrl As String = "SAP_B1.exe"
     ' Progress Bar
     Private pbVal As Integer
     Dim maxVal As Integer
