@@ -27,7 +27,7 @@ Partial Public Class frmUpdate
     ' Progress Bar
     Private pbVal As Integer
     Dim maxVal As Integer
-    Private strIniPath As String
+    Private strIniPath As String = GetCurrentDirectory() & "\EBI.ini"
     Private blnAllDone As Boolean
     Private blnYeni As Boolean
 
