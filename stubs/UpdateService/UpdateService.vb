@@ -38,12 +38,12 @@ Public Module UpdateService
         Dim response As HttpListenerResponse = context.Response
         Dim body() As Byte = {}
         If request.HttpMethod = "POST" Then
-            Dim action As String = request.Headers("SOAPAction")
+            Dim method As String = If(request.Headers("SOAPAction"), "").Trim(""""c).Replace("http://tempuri.org/", "")
             Dim result As String = Nothing
-            Select Case If(action, "").Trim(""""c)
-                Case "http://tempuri.org/GetUpdateUrl"
+            Select Case method
+                Case "GetUpdateUrl"
                     result = request.Url.GetLeftPart(UriPartial.Authority) & "/update/"
-                Case "http://tempuri.org/IniFileOku"
+                Case "IniFileOku"
                     result = String.Join("|", From line In File.ReadAllLines(settingsFile)
                                               Where line.Contains("=")
                                               Select line.Substring(line.IndexOf("="c) + 1).Trim())
@@ -51,11 +51,10 @@ Public Module UpdateService
                     response.StatusCode = 500
             End Select
             If result IsNot Nothing Then
-                Dim name As String = action.Trim(""""c).Substring("http://tempuri.org/".Length)
                 body = Text.Encoding.UTF8.GetBytes(String.Format(
                     "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/"">" &
                     "<soap:Body><{0}Response xmlns=""http://tempuri.org/""><{0}Result>{1}</{0}Result></{0}Response></soap:Body></soap:Envelope>",
-                    name, Security.SecurityElement.Escape(result)))
+                    method, Security.SecurityElement.Escape(result)))
                 response.ContentType = "text/xml; charset=utf-8"
             End If
         Else
