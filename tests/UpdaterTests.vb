@@ -69,16 +69,22 @@ Public Class UpdaterTests
         End Using
     End Function
 
+    ' Polls until the condition holds or the time is up; says whether it held.
+    Private Function WaitUntil(ByVal condition As Func(Of Boolean), ByVal milliseconds As Integer) As Boolean
+        For waited As Integer = 0 To milliseconds Step 500
+            If condition() Then Return True
+            Threading.Thread.Sleep(500)
+        Next
+        Return False
+    End Function
+
     ' The updater's MsgBox is a window titled with the program's name; it is closed with Enter.
     Private Sub CloseMessageBox()
         Dim window As String = ""
-        Dim waited As Integer = 0
-        Do While window = "" AndAlso waited < 60000
-            Threading.Thread.Sleep(500)
-            waited += 500
-            window = Xdotool("search --name ^SAPB1UPDATE$")
-        Loop
-        Assert.False(window = "", "no message box")
+        Assert.True(WaitUntil(Function()
+                                  window = Xdotool("search --name ^SAPB1UPDATE$")
+                                  Return window <> ""
+                              End Function, 60000), "no message box")
         Assert.False(updater.HasExited, "the updater ended before its message box was closed")
         Xdotool("key --window " & window & " Return")
         Assert.True(updater.WaitForExit(20000), "the updater did not end after its message box")
@@ -92,7 +98,7 @@ Public Class UpdaterTests
 
     <Fact>
     Public Sub UnreachableUrl1ShowsItsMessageAndDownloadsNothing()
-        WriteIni(String.Format("http://127.0.0.1:{0}/Service.asmx", port))
+        WriteIni(serviceUrl)
         StartUpdater()
         CloseMessageBox()
         Assert.False(File.Exists(Path.Combine(programFolder, "SAP_B1.exe")))
@@ -108,12 +114,7 @@ Public Class UpdaterTests
             Assert.Equal(File.ReadAllBytes(Path.Combine(updateFolder, name)), File.ReadAllBytes(Path.Combine(programFolder, name)))
         Next
         Assert.Equal(ini, File.ReadAllText(Path.Combine(programFolder, "EBI.ini")))
-        Dim log As String = Path.Combine(programFolder, "SAP_B1.log")
-        For waited As Integer = 0 To 20000 Step 500
-            If File.Exists(log) Then Exit For
-            Threading.Thread.Sleep(500)
-        Next
-        Assert.True(File.Exists(log), "SAP_B1.exe was not started")
+        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(programFolder, "SAP_B1.log")), 20000), "SAP_B1.exe was not started")
     End Sub
 
     <Fact>
