@@ -223,6 +223,9 @@ Partial Public Class frmUpdate
             Try
                 m_resp = CType(m_req.EndGetResponse(res), HttpWebResponse)
             Catch ex As WebException
+                MsgBox(ex.Message)
+                Start_SAP_B1()
+                Me.Invoke(New System.EventHandler(AddressOf Close))
                 Exit Sub
             End Try
 

@@ -118,6 +118,20 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
+    Public Sub AFileTheServerLacksShowsTheErrorThenStartsTheSapB1ThatIsThere()
+        WriteIni(serviceUrl)
+        File.Move(Path.Combine(updateFolder, "SAP_B1.exe"), Path.Combine(programFolder, "SAP_B1.exe"))
+        Dim service As Net.HttpListener = UpdateService.Start(port, updateFolder, settingsFile)
+        Try
+            StartUpdater()
+            CloseMessageBox()
+        Finally
+            service.Stop()
+        End Try
+        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(programFolder, "SAP_B1.log")), 20000), "SAP_B1.exe was not started")
+    End Sub
+
+    <Fact>
     Public Sub LeavesPresentLibrariesAndRewritesEbiIniWhenTheServerNamesAnotherUrl1()
         WriteIni(serviceUrl)
         WriteSettings("http://127.0.0.1:1/New.asmx", "http://127.0.0.1:2/New.asmx")
