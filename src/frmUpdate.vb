@@ -273,6 +273,8 @@ Partial Public Class frmUpdate
             End If
 
         Catch ex As Exception
+            If m_fs IsNot Nothing Then m_fs.Close()
+            m_resp.Close()
             MsgBox(ex.Message)
         End Try
     End Sub
