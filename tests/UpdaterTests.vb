@@ -49,12 +49,16 @@ Public Class UpdaterTests
         updater = Process.Start(info)
     End Sub
 
-    ' Runs the updater against the stand-in service and waits for it to end on its own.
-    Private Sub RunUpdate()
+    ' Runs the updater against the stand-in service until it ends: on its own, or after its message box.
+    Private Sub RunUpdate(Optional ByVal withMessageBox As Boolean = False)
         Dim service As Net.HttpListener = UpdateService.Start(port, updateFolder, settingsFile)
         Try
             StartUpdater()
-            Assert.True(updater.WaitForExit(60000), "the updater did not end")
+            If withMessageBox Then
+                CloseMessageBox()
+            Else
+                Assert.True(updater.WaitForExit(60000), "the updater did not end")
+            End If
         Finally
             service.Stop()
         End Try
@@ -121,13 +125,7 @@ Public Class UpdaterTests
     Public Sub AFileTheServerLacksShowsTheErrorThenStartsTheSapB1ThatIsThere()
         WriteIni(serviceUrl)
         File.Move(Path.Combine(updateFolder, "SAP_B1.exe"), Path.Combine(programFolder, "SAP_B1.exe"))
-        Dim service As Net.HttpListener = UpdateService.Start(port, updateFolder, settingsFile)
-        Try
-            StartUpdater()
-            CloseMessageBox()
-        Finally
-            service.Stop()
-        End Try
+        RunUpdate(withMessageBox:=True)
         Assert.True(WaitUntil(Function() File.Exists(Path.Combine(programFolder, "SAP_B1.log")), 20000), "SAP_B1.exe was not started")
     End Sub
 
