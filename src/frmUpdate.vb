@@ -233,7 +233,7 @@ Partial Public Class frmUpdate
             ' we can be sure that EndRead returns 0 only when EOF is reached.)
             ReDim dataBuffer(DataBlockSize)
 
-            maxVal = Fix(m_resp.ContentLength)
+            maxVal = m_resp.ContentLength
             pbProgress.Invoke(New System.EventHandler(AddressOf SetProgressMax))
             m_fs = New FileStream(GetCurrentDirectory() & "\" & UpdateFileUrl, FileMode.Create)
             m_resp.GetResponseStream.BeginRead(dataBuffer, 0, DataBlockSize, AddressOf OnDataRead, Me)
