@@ -58,9 +58,9 @@ Public Module UpdateService
                 response.ContentType = "text/xml; charset=utf-8"
             End If
         Else
-            Dim file As String = Path.Combine(updateFolder, Path.GetFileName(request.Url.AbsolutePath))
-            If request.Url.AbsolutePath.StartsWith("/update/") AndAlso IO.File.Exists(file) Then
-                body = IO.File.ReadAllBytes(file)
+            Dim servedFile As String = Path.Combine(updateFolder, Path.GetFileName(request.Url.AbsolutePath))
+            If request.Url.AbsolutePath.StartsWith("/update/") AndAlso File.Exists(servedFile) Then
+                body = File.ReadAllBytes(servedFile)
             Else
                 response.StatusCode = 404
             End If
